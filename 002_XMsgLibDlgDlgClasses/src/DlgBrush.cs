@@ -1,0 +1,155 @@
+using System;
+using XMsgLib.Dlg.DlgClasses;
+
+namespace XMsgLib.Dlg.DlgClasses
+{
+    /// <summary>
+    /// Holds one background brush handle for the dialog; BrushOrg records which loader produced it
+    /// (1 solid, 2 stock or system color, 3 hatch, 4 resource, 5 pattern, 6 caller brush).
+    /// </summary>
+    internal class DlgBrush:BaseDisposable
+    {
+        public IntPtr hBrush;
+        public int BrushOrg;
+        public bool releasehandle;
+        public DlgBrush()
+        {
+            hBrush = IntPtr.Zero;
+        }
+
+        public DlgBrush(int syscolorindex)
+        {
+            hBrush = IntPtr.Zero;
+            LoadBackcolorFromSystemColor(syscolorindex);
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            ResetObject();
+            base.Dispose(disposing);
+        }
+
+        /// <summary>
+        /// Deletes the brush only when releasehandle is set, so system-color and caller brushes are
+        /// never deleted here; the handle is cleared either way.
+        /// </summary>
+        public void ResetObject()
+        {
+            if (hBrush != IntPtr.Zero)
+            {
+                if (releasehandle)
+                {
+                    NativeMethods.DeleteObject(hBrush);
+                }
+            }
+            hBrush = IntPtr.Zero;
+            releasehandle = false;
+        }
+
+        public int ResetBackcolor()
+        {
+            ResetObject();
+            return 0;
+        }
+
+        /// <summary>
+        /// Every loader calls ResetObject first, so a brush this object owns is freed before the
+        /// handle is replaced.
+        /// </summary>
+        public IntPtr LoadBackcolorFromSolidColor(int crColor)
+        {
+            ResetObject();
+            hBrush = NativeMethods.CreateSolidBrush(crColor);
+            releasehandle = true;
+            BrushOrg = 1;
+            return hBrush; 
+        }
+
+        public IntPtr LoadBackcolorFromStockObjects(int stockobjectindex)
+        {
+            ResetObject();
+            hBrush = NativeMethods.GetStockObject(stockobjectindex);
+            releasehandle = true;
+            BrushOrg = 2;
+            return hBrush; 
+        }
+
+        /// <summary>
+        /// System color brushes belong to the system and must not be deleted, hence releasehandle
+        /// stays false.
+        /// </summary>
+        public IntPtr LoadBackcolorFromSystemColor(int syscolorindex)
+        {
+            ResetObject();
+            hBrush = NativeMethods.GetSysColorBrush(syscolorindex);
+            releasehandle = false;
+            BrushOrg = 2;
+            return hBrush; 
+        }
+
+        public IntPtr LoadBackcolorFromHatchBrush(int hatchstyle, int crColor)
+        {
+            ResetObject();
+            hBrush = NativeMethods.CreateHatchBrush(hatchstyle, crColor);
+            releasehandle = true;
+            BrushOrg = 3;
+            return hBrush; 
+        }
+
+        /// <summary>
+        /// The bitmap is loaded from the module and the module is freed straight after; hBrush
+        /// stays zero when the library cannot be loaded.
+        /// </summary>
+        public IntPtr LoadBackcolorFromResourceFile(string resourcefile, int resourceindex)
+        {
+            ResetObject();
+            IntPtr hModule = NativeMethods.LoadLibrary(resourcefile);
+            if (hModule != IntPtr.Zero)//X was the module loaded successfully?
+            {
+                hBrush = NativeMethods.LoadImage(hModule, new IntPtr(resourceindex), (int)Win32.IMAGE_BITMAP, 0, 0, 0);
+                NativeMethods.FreeLibrary(hModule);
+            }
+            releasehandle = true;
+            BrushOrg = 4;
+            return hBrush; 
+        }
+
+        /// <summary>
+        /// The pattern brush is built from the loaded bitmap; if loading fails hBrush remains zero
+        /// and ResetObject skips it.
+        /// </summary>
+        public IntPtr LoadBackcolorFromBitmapFile(string bitmapfile)
+        {
+            ResetObject();
+            IntPtr hbitmap = NativeMethods.LoadImage(NativeMethods.GetModuleHandle(null),
+                bitmapfile, (int)Win32.IMAGE_BITMAP, 0, 0, Win32.LR_LOADFROMFILE);
+            if (hbitmap != IntPtr.Zero)
+            { 
+                hBrush = NativeMethods.CreatePatternBrush(hbitmap);
+            }
+            releasehandle = true;
+            BrushOrg = 5;
+            return hBrush;
+        }
+
+        public IntPtr LoadBackcolorFromHbitmap(IntPtr hbmp)
+        {
+            ResetObject();
+            hBrush = NativeMethods.CreatePatternBrush(hbmp);
+            releasehandle = true;
+            BrushOrg = 5;
+            return hBrush;
+        }
+        /// <summary>
+        /// The caller keeps ownership of hNewBrush, so it is not deleted on reset or dispose.
+        /// </summary>
+        public IntPtr LoadBackcolorFromHbrush(IntPtr hNewBrush)
+        {
+            ResetObject();
+            hBrush = hNewBrush;
+            releasehandle = false;
+            BrushOrg = 6;
+            return hBrush; 
+        }
+    }
+}
