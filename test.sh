@@ -14,5 +14,5 @@ python3 stubs/recharge/recharge_server.py & STUB=$!
 trap 'kill $STUB $XVFB 2>/dev/null' EXIT
 until (echo > /dev/tcp/127.0.0.1/8085) 2>/dev/null; do sleep 0.2; done
 RUNNER="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-mono "$RUNNER" -noshadow 001_BeltaNia/tests/bin/Release/net48/BeltaNia.Tests.dll \
-  002_XMsgLibDlgDlgClasses/tests/bin/Release/net48/XMsgLib.Tests.dll
+mono "$RUNNER" 001_BeltaNia/tests/bin/Release/net48/BeltaNia.Tests.dll \
+  002_XMsgLibDlgDlgClasses/tests/bin/Release/net48/XMsgLib.Tests.dll -noshadow
