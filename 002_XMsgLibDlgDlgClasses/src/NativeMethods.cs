@@ -52,8 +52,8 @@ namespace XMsgLib.Dlg.DlgClasses
 
         internal const uint DT_LEFT = 0x0000;
         internal const uint DT_SINGLELINE = 0x0020;
-        internal const uint DT_CALCRECT = 0x0400;
-        internal const uint DT_NOPREFIX = 0x0800;
+        internal const uint DT_CALCRECT = Win32.DT_CALCRECT;
+        internal const uint DT_NOPREFIX = Win32.DT_NOPREFIX;
 
         internal const int SM_CXHSCROLL = 21;
         internal const int SM_CYMENUCHECK = 72;
@@ -65,7 +65,7 @@ namespace XMsgLib.Dlg.DlgClasses
         internal const int FW_BOLD = 700;
         internal const int IDC_HAND = 32649;
         internal const int SW_SHOW = 5;
-        internal const int DEFAULT_CHARSET = 1;
+        internal const int DEFAULT_CHARSET = Win32.DEFAULT_CHARSET;
         #endregion
 
         #region Structs
