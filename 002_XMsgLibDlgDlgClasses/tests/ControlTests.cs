@@ -111,12 +111,19 @@ namespace XMsgLib.Tests
             DestroyWindow(dlg);
         }
 
+        // The message box's buttons, found in its dialog.
+        private static DlgButtons Located(IntPtr dlg)
+        {
+            var buttons = new DlgButtons(FixedValues.BUTTON_TYPE_COUNT);
+            buttons.LocateButtons(dlg);
+            return buttons;
+        }
+
         [Fact]
         public void X4_DlgButtonsSetsUpLocatesMeasuresInsertsAndMovesButtons()
         {
             IntPtr dlg = Dialog.Create(1, 2, 9);
-            var buttons = new DlgButtons(FixedValues.BUTTON_TYPE_COUNT);
-            buttons.LocateButtons(dlg);
+            DlgButtons buttons = Located(dlg);
             buttons.AssignButtonCaption(0, "Go");
             buttons.AssignButtonCaption(1, "");
             buttons.AssignButtonToolTip(1, "Stops it");
@@ -158,8 +165,7 @@ namespace XMsgLib.Tests
         public void X4_AllDisabledTurnsTheFirstButtonOtherThanHelpBackOn()
         {
             IntPtr dlg = Dialog.Create(9, 2, 4);
-            var buttons = new DlgButtons(FixedValues.BUTTON_TYPE_COUNT);
-            buttons.LocateButtons(dlg);
+            DlgButtons buttons = Located(dlg);
             foreach (int i in new[] { 1, 3, 8 })
                 buttons.AssignButtonEnabled(i, false);
             buttons.EnableButtons();
@@ -173,8 +179,7 @@ namespace XMsgLib.Tests
         public void X4_OnlyAnAuxiliaryButtonsClickIsTold()
         {
             IntPtr dlg = Dialog.Create(1, 2);
-            var buttons = new DlgButtons(FixedValues.BUTTON_TYPE_COUNT);
-            buttons.LocateButtons(dlg);
+            DlgButtons buttons = Located(dlg);
             buttons.AssignButtonCaption(NativeMethods.MbButtonAUX1 + 1, "Extra");
             buttons.InsertAuxButtons();
             IntPtr extra = buttons.dlgbutton[NativeMethods.MbButtonAUX1 + 1].hwnd;
