@@ -6,7 +6,8 @@ Public Class frmHttpLogin
             ChkRemember.Checked = CBool(Application.UserAppDataRegistry.GetValue("regRemember"))
             If ChkRemember.Checked = True Then
                 txtMobileno.Text = CStr(Application.UserAppDataRegistry.GetValue("regMobileNo"))
-                txtPin.Text = CStr(Application.UserAppDataRegistry.GetValue("regPIN"))
+                Dim savedPin = Application.UserAppDataRegistry.GetValue("regPIN")
+                txtPin.Text = If(TypeOf savedPin Is Byte(), Encoding.UTF8.GetString(ProtectedData.Unprotect(CType(savedPin, Byte()), Nothing, DataProtectionScope.CurrentUser)), CStr(savedPin))
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbLf & ex.StackTrace, "Login Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -25,7 +26,7 @@ Public Class frmHttpLogin
 
         Application.UserAppDataRegistry.SetValue("regMobileNo", txtMobileno.Text)
         If ChkRemember.Checked Then
-            Application.UserAppDataRegistry.SetValue("regPIN", txtPin.Text)
+            Application.UserAppDataRegistry.SetValue("regPIN", ProtectedData.Protect(Encoding.UTF8.GetBytes(txtPin.Text), Nothing, DataProtectionScope.CurrentUser))
         Else
             Application.UserAppDataRegistry.DeleteValue("regPIN", False)
         End If

@@ -105,10 +105,17 @@ Public Class LoginTests
 
     <Fact>
     Public Sub B3_RememberKeepsThePinAndTheNextStartFillsItIn()
+        ' A PIN kept in plain text by an earlier version is still filled in.
+        Application.UserAppDataRegistry.SetValue("regRemember", True)
+        Application.UserAppDataRegistry.SetValue("regPIN", "4321")
         Dim first = NewLogin()
+        Assert.Equal("4321", first.txtPin.Text)
         first.ChkRemember.Checked = True
         ClickLogin(first, Mobile, "0000")
         first.Close()
+        ' The kept PIN is protected for this user, not plain text.
+        Dim kept = CType(Application.UserAppDataRegistry.GetValue("regPIN"), Byte())
+        Assert.DoesNotContain("0000", Text.Encoding.UTF8.GetString(kept))
 
         Dim second = NewLogin()
         Assert.True(second.ChkRemember.Checked)
