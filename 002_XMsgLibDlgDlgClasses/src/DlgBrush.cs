@@ -97,8 +97,9 @@ namespace XMsgLib.Dlg.DlgClasses
         }
 
         /// <summary>
-        /// The bitmap is loaded from the module and the module is freed straight after; hBrush
-        /// stays zero when the library cannot be loaded.
+        /// The bitmap is loaded from the module, a pattern brush is built from it, and the bitmap
+        /// and the module are freed straight after; hBrush stays zero when the library cannot be
+        /// loaded.
         /// </summary>
         public IntPtr LoadBackcolorFromResourceFile(string resourcefile, int resourceindex)
         {
@@ -106,7 +107,9 @@ namespace XMsgLib.Dlg.DlgClasses
             IntPtr hModule = NativeMethods.LoadLibrary(resourcefile);
             if (hModule != IntPtr.Zero)//X was the module loaded successfully?
             {
-                hBrush = NativeMethods.LoadImage(hModule, new IntPtr(resourceindex), (int)Win32.IMAGE_BITMAP, 0, 0, 0);
+                IntPtr hbitmap = NativeMethods.LoadImage(hModule, new IntPtr(resourceindex), (int)Win32.IMAGE_BITMAP, 0, 0, 0);
+                hBrush = NativeMethods.CreatePatternBrush(hbitmap);
+                NativeMethods.DeleteObject(hbitmap);
                 NativeMethods.FreeLibrary(hModule);
             }
             releasehandle = true;
@@ -115,8 +118,8 @@ namespace XMsgLib.Dlg.DlgClasses
         }
 
         /// <summary>
-        /// The pattern brush is built from the loaded bitmap; if loading fails hBrush remains zero
-        /// and ResetObject skips it.
+        /// The pattern brush is built from the loaded bitmap, which is then freed; if loading fails
+        /// hBrush remains zero and ResetObject skips it.
         /// </summary>
         public IntPtr LoadBackcolorFromBitmapFile(string bitmapfile)
         {
@@ -126,6 +129,7 @@ namespace XMsgLib.Dlg.DlgClasses
             if (hbitmap != IntPtr.Zero)
             { 
                 hBrush = NativeMethods.CreatePatternBrush(hbitmap);
+                NativeMethods.DeleteObject(hbitmap);
             }
             releasehandle = true;
             BrushOrg = 5;

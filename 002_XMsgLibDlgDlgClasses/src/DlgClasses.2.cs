@@ -33,7 +33,7 @@ namespace XMsgLib.Dlg.DlgClasses
       }
       // The cursor comes from LoadCursor with a system ID, so it is shared; only the handle is
       // dropped here, and the font is freed regardless of disposing because it owns a GDI handle.
-      if (hcursor != IntPtr.Zero) NativeMethods.DestroyCursor(hcursor);
+      hcursor = IntPtr.Zero;
       // The tooltip window belongs to this object, not to the control, so it is destroyed here
       // rather than with the parent dialog.
       if (NativeMethods.WEx(tt_hwnd)) NativeMethods.DestroyWindow(tt_hwnd);
@@ -48,10 +48,8 @@ namespace XMsgLib.Dlg.DlgClasses
     public void DestroyChildWindow()
     { if (NativeMethods.WEx(tt_hwnd))
       { NativeMethods.DestroyWindow(tt_hwnd);
-        // Runs only when a tooltip exists, so a control without a tooltip keeps its handle after
-        // this call.
-        AssignHWnd(IntPtr.Zero);
       }
+      AssignHWnd(IntPtr.Zero);
     }
 
     public void AssignCustomCaption(string newcaption)
@@ -134,8 +132,7 @@ namespace XMsgLib.Dlg.DlgClasses
       { href = "";
         AssignCtrlToolTip("");
         if(hcursor != IntPtr.Zero)
-        { NativeMethods.DestroyCursor(hcursor);
-          hcursor=IntPtr.Zero;
+        { hcursor=IntPtr.Zero;
         }
       }
       else

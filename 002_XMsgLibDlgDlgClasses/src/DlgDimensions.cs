@@ -270,13 +270,13 @@ namespace XMsgLib.Dlg.DlgClasses
             }
 
             // When the content cannot fit, the input box shrinks by the overflow, at least 16
-            // pixels; e.g. a 100 high box with 40 overflow becomes 60.
+            // pixels, but not below zero; e.g. a 100 high box with 40 overflow becomes 60.
             if (DlgClientMinDimensions.cy > DlgClientMaxDimensions.cy)
             {
                 if (TextInputDimensions.cy > 0)
                 {
-                    int tctxt = TextInputDimensions.cy - Math.Max(16,
-                        DlgClientMinDimensions.cy - DlgClientMaxDimensions.cy);
+                    int tctxt = Math.Max(0, TextInputDimensions.cy - Math.Max(16,
+                        DlgClientMinDimensions.cy - DlgClientMaxDimensions.cy));
                     DlgClientMinDimensions.cy -= TextInputDimensions.cy + tctxt;
                     TextInputDimensions.cy = tctxt;
                 }

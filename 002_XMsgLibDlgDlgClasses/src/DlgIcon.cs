@@ -53,6 +53,7 @@ namespace XMsgLib.Dlg.DlgClasses
         [SecurityPermissionAttribute(SecurityAction.LinkDemand, UnmanagedCode = true)]
         public IntPtr LoadIconFromFileType(string filetype)
         {
+            ResetObject();
             NativeMethods.SHFILEINFO shInfo;
             shInfo = new NativeMethods.SHFILEINFO();
             // SHGFI_USEFILEATTRIBUTES lets the type icon be looked up from the name alone, so the
@@ -82,9 +83,10 @@ namespace XMsgLib.Dlg.DlgClasses
         public IntPtr LoadIconFromResourceFile(string resourcefile, int iconindex)
         {
             ResetObject();
-            // iconindex picks an icon inside resourcefile; a zero result leaves the object not
-            // owning anything.
+            // iconindex picks an icon inside resourcefile; a zero result, or the 1 given for a file
+            // that is no executable, library or icon file, leaves the object not owning anything.
             hIcon = NativeMethods.ExtractIcon(NativeMethods.GetModuleHandle(null), resourcefile, iconindex);
+            if (hIcon == new IntPtr(1)) hIcon = IntPtr.Zero;
             if (hIcon != IntPtr.Zero)
             {
                 releasehandle = true;

@@ -114,6 +114,7 @@ namespace XMsgLib.Dlg.DlgClasses
             {
                 NativeMethods.DEVMODE dm;
                 dm = new NativeMethods.DEVMODE();
+                dm.dmSize = (short)Marshal.SizeOf(dm);
                 // The monitor's desktop origin is added to X and Y, so positions are relative to
                 // that display; it is read from monitorinfo, so RequeryWindow must have run.
                 NativeMethods.EnumDisplaySettingsW(monitorinfo.szDeviceName, Win32.ENUM_CURRENT_SETTINGS, ref dm);

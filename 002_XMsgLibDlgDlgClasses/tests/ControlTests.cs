@@ -93,7 +93,7 @@ namespace XMsgLib.Tests
             Assert.Equal("", link.href);
             Assert.Equal("", link.tt_text);
             Assert.Equal(IntPtr.Zero, link.hcursor);
-            Assert.False(DestroyCursor(cursor));
+            Assert.True(DestroyCursor(cursor)); // shared, so still alive
         }
 
         [Fact]

@@ -67,6 +67,8 @@ namespace XMsgLib.Tests
             Assert.True(overflow > 16);
             Assert.Equal(100 - overflow, tight.TextInputDimensions.cy);
             Assert.Equal(150, tight.DlgClientMinDimensions.cy);
+            // an overflow larger than the box leaves it no height, not a negative one
+            Assert.Equal(0, Layout(Short, 0, 100, 30).TextInputDimensions.cy);
         }
 
         [Fact]

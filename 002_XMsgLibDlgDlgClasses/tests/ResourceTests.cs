@@ -83,10 +83,14 @@ namespace XMsgLib.Tests
             IntPtr bitmap = LoadImage(IntPtr.Zero, bmp, (int)Win32.IMAGE_BITMAP, 0, 0, Win32.LR_LOADFROMFILE);
             IntPtr callers = CreateSolidBrush(0x00FF00);
             var origins = new System.Collections.Generic.List<int>();
+            IntPtr dc = CreateCompatibleDC(IntPtr.Zero), white = GetStockObject(WHITE_BRUSH);
+            SelectObject(dc, white);
             Action<IntPtr> loaded = h =>
             {
                 Assert.NotEqual(IntPtr.Zero, h);
                 Assert.Equal(h, brush.hBrush);
+                Assert.Equal(white, SelectObject(dc, h)); // it paints as a brush
+                SelectObject(dc, white);
                 origins.Add(brush.BrushOrg);
             };
             loaded(colors.LoadBackcolorFromSolidColor(main, 0x0000FF));

@@ -28,6 +28,11 @@ namespace XMsgLib.Tests
             Assert.Equal(new[] { 200, 150, 401 }, new[] { dialog.rect.left, dialog.rect.top, dialog.GetWidth() });
             window.RequeryWindow();
             Assert.Equal(230, window.rect.left);
+            // on a monitor placed right of the first one, the place is taken from that monitor
+            Environment.SetEnvironmentVariable("WIN32_SCREEN", "1024x768+1024+0");
+            try { dialog.PositionWindow(200, 150, 400, 300, SWP_NOZORDER, 1); }
+            finally { Environment.SetEnvironmentVariable("WIN32_SCREEN", null); }
+            Assert.Equal(1224, dialog.rect.left);
 
             window.AssignHWnd(IntPtr.Zero);
             Assert.Equal(IntPtr.Zero, window.hwnd);

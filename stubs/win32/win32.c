@@ -4,7 +4,8 @@
  * the DLLs to this library through XMsgLib.dll.config. It keeps what the caller hands it (windows
  * with their class, text, style, place, size, parent, id, font, icon and check state; fonts,
  * device contexts, brushes, bitmaps, icons, cursors, modules) and answers from that.
- * One desktop window and one monitor: its size is WIN32_SCREEN ("WIDTHxHEIGHT"), else 1024x768.
+ * One desktop window and one monitor: its size is WIN32_SCREEN ("WIDTHxHEIGHT"), else 1024x768;
+ * "WIDTHxHEIGHT+X+Y" places the monitor at X,Y on the desktop.
  * Strings are UTF-16, as in the W functions.
  */
 #include <stdint.h>
@@ -156,6 +157,14 @@ static void screen_size(int *w, int *h)
     const char *s = getenv("WIN32_SCREEN");
     *w = 1024; *h = 768;
     if (s) sscanf(s, "%dx%d", w, h);
+}
+
+static void screen_origin(int *x, int *y)
+{
+    const char *s = getenv("WIN32_SCREEN");
+    int w, h;
+    *x = *y = 0;
+    if (s) sscanf(s, "%dx%d+%d+%d", &w, &h, x, y);
 }
 
 static void message_font(LOGFONTW *lf)
@@ -428,10 +437,11 @@ intptr_t MonitorFromWindow(intptr_t h, uint32_t flags) { (void)h; (void)flags; r
 int GetMonitorInfoW(intptr_t mon, MONITORINFOEXW *mi)
 {
     if (mon != 0x7000 || !mi || mi->cbSize < 40) return 0;
-    int w, h;
+    int w, h, x, y;
     screen_size(&w, &h);
-    mi->rcMonitor.left = mi->rcMonitor.top = 0;
-    mi->rcMonitor.right = w; mi->rcMonitor.bottom = h;
+    screen_origin(&x, &y);
+    mi->rcMonitor.left = x; mi->rcMonitor.top = y;
+    mi->rcMonitor.right = x + w; mi->rcMonitor.bottom = y + h;
     mi->rcWork = mi->rcMonitor;
     mi->dwFlags = 1; /* MONITORINFOF_PRIMARY */
     if (mi->cbSize >= sizeof *mi) setw(mi->szDevice, "\\\\.\\DISPLAY1", 32);
@@ -441,14 +451,16 @@ int GetMonitorInfoW(intptr_t mon, MONITORINFOEXW *mi)
 int EnumDisplaySettingsW(const wchar *device, int mode, DEVMODEW *dm)
 {
     char *name = device ? narrow(device) : NULL;
-    int ok = dm && mode == -1 && (!name || strcmp(name, "\\\\.\\DISPLAY1") == 0);
+    /* the caller sets dmSize to the structure's size first */
+    int ok = dm && dm->dmSize >= sizeof *dm && mode == -1 && (!name || strcmp(name, "\\\\.\\DISPLAY1") == 0);
     free(name);
     if (!ok) return 0;
-    int w, h;
+    int w, h, x, y;
     screen_size(&w, &h);
+    screen_origin(&x, &y);
     setw(dm->dmDeviceName, "\\\\.\\DISPLAY1", 32);
-    dm->dmSize = sizeof *dm;
-    dm->dmPositionX = dm->dmPositionY = 0;
+    dm->dmPositionX = x;
+    dm->dmPositionY = y;
     dm->dmBitsPerPel = 32;
     dm->dmPelsWidth = w;
     dm->dmPelsHeight = h;
