@@ -131,9 +131,7 @@ namespace XMsgLib.Dlg.DlgClasses
     { if (newhref.Trim().Length==0)
       { href = "";
         AssignCtrlToolTip("");
-        if(hcursor != IntPtr.Zero)
-        { hcursor=IntPtr.Zero;
-        }
+        hcursor=IntPtr.Zero;
       }
       else
       { href=newhref.ToString();

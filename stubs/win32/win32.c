@@ -152,19 +152,12 @@ static int file_exists(const wchar *path)
     return ok;
 }
 
-static void screen_size(int *w, int *h)
+/* The monitor's size and its place on the desktop, from WIN32_SCREEN. */
+static void screen(int *w, int *h, int *x, int *y)
 {
     const char *s = getenv("WIN32_SCREEN");
-    *w = 1024; *h = 768;
-    if (s) sscanf(s, "%dx%d", w, h);
-}
-
-static void screen_origin(int *x, int *y)
-{
-    const char *s = getenv("WIN32_SCREEN");
-    int w, h;
-    *x = *y = 0;
-    if (s) sscanf(s, "%dx%d+%d+%d", &w, &h, x, y);
+    *w = 1024; *h = 768; *x = *y = 0;
+    if (s) sscanf(s, "%dx%d+%d+%d", w, h, x, y);
 }
 
 static void message_font(LOGFONTW *lf)
@@ -203,8 +196,9 @@ int MulDiv(int a, int b, int c)
 intptr_t GetDesktopWindow(void)
 {
     if (!wins[0].alive) {
+        int x, y;
         wins[0].alive = 1;
-        screen_size(&wins[0].w, &wins[0].h);
+        screen(&wins[0].w, &wins[0].h, &x, &y);
         setw(wins[0].cls, "#32769", 64);
         wins[0].text = wdup(NULL);
     }
@@ -398,8 +392,8 @@ intptr_t LoadImageW(intptr_t inst, const wchar *name, int type, int cx, int cy, 
 /* ---- user32: metrics, monitor, text ---- */
 int GetSystemMetrics(int i)
 {
-    int w, h;
-    screen_size(&w, &h);
+    int w, h, x, y;
+    screen(&w, &h, &x, &y);
     switch (i) {
     case 0: return w;                  /* SM_CXSCREEN */
     case 1: return h;                  /* SM_CYSCREEN */
@@ -438,8 +432,7 @@ int GetMonitorInfoW(intptr_t mon, MONITORINFOEXW *mi)
 {
     if (mon != 0x7000 || !mi || mi->cbSize < 40) return 0;
     int w, h, x, y;
-    screen_size(&w, &h);
-    screen_origin(&x, &y);
+    screen(&w, &h, &x, &y);
     mi->rcMonitor.left = x; mi->rcMonitor.top = y;
     mi->rcMonitor.right = x + w; mi->rcMonitor.bottom = y + h;
     mi->rcWork = mi->rcMonitor;
@@ -456,8 +449,7 @@ int EnumDisplaySettingsW(const wchar *device, int mode, DEVMODEW *dm)
     free(name);
     if (!ok) return 0;
     int w, h, x, y;
-    screen_size(&w, &h);
-    screen_origin(&x, &y);
+    screen(&w, &h, &x, &y);
     setw(dm->dmDeviceName, "\\\\.\\DISPLAY1", 32);
     dm->dmPositionX = x;
     dm->dmPositionY = y;
