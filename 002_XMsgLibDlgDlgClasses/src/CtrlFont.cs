@@ -11,12 +11,12 @@ namespace XMsgLib.Dlg.DlgClasses
     /// </summary>
     internal class CtrlFont:BaseDisposable
     {
-        public string fontname;//X empty: use the default system font
-        public int fontsize;//X 0: use the default font size
-        public int fontitalic;//X 0 (None), 1 (italic)
-        public int fontweight;//X 0: default weight
-        public int fontunderlined;//X 0 (None), 1 (underlined)
-        public int fontstrikeout;//X 0 (None), 1 (strikeout)
+        public string fontname;// empty: use the default system font
+        public int fontsize;// 0: use the default font size
+        public int fontitalic;// 0 (None), 1 (italic)
+        public int fontweight;// 0: default weight
+        public int fontunderlined;// 0 (None), 1 (underlined)
+        public int fontstrikeout;// 0 (None), 1 (strikeout)
         public int fontcharset = Win32.DEFAULT_CHARSET;
         public IntPtr hfont;
         public CtrlFont()
@@ -63,7 +63,7 @@ namespace XMsgLib.Dlg.DlgClasses
             }
 
             IntPtr hdesktop = NativeMethods.GetDesktopWindow();
-            IntPtr hdc = NativeMethods.GetWindowDC(hdesktop);//X display resolution
+            IntPtr hdc = NativeMethods.GetWindowDC(hdesktop);// display resolution
             int screenfontsize = NativeMethods.GetDeviceCaps(hdc, (int)Win32.GetDeviceCaps.LOGPIXELSY);
             NativeMethods.ReleaseDC(hdesktop, hdc);
             
@@ -88,7 +88,7 @@ namespace XMsgLib.Dlg.DlgClasses
             }
             if (fontweight != 0)
             {
-                ncm.lfMessageFont.lfWeight = fontweight;//X FW_NORMAL 400, FW_BOLD 700
+                ncm.lfMessageFont.lfWeight = fontweight;// FW_NORMAL 400, FW_BOLD 700
             }
             if (fontitalic != 0)
             {

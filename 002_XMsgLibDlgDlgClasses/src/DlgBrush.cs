@@ -105,7 +105,7 @@ namespace XMsgLib.Dlg.DlgClasses
         {
             ResetObject();
             IntPtr hModule = NativeMethods.LoadLibrary(resourcefile);
-            if (hModule != IntPtr.Zero)//X was the module loaded successfully?
+            if (hModule != IntPtr.Zero)// was the module loaded successfully?
             {
                 IntPtr hbitmap = NativeMethods.LoadImage(hModule, new IntPtr(resourceindex), (int)Win32.IMAGE_BITMAP, 0, 0, 0);
                 hBrush = NativeMethods.CreatePatternBrush(hbitmap);

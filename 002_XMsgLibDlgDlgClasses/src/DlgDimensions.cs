@@ -11,22 +11,22 @@ namespace XMsgLib.Dlg.DlgClasses
     /// </summary>
     internal class DlgDimensions : BaseDisposable
     {
-        private NativeMethods.SIZE StdUnit;//X font unit
-        private NativeMethods.TEXTMETRIC tm;//X text metrics
-        private IntPtr hDC;            //X device context of the window, temporary
+        private NativeMethods.SIZE StdUnit;// font unit
+        private NativeMethods.TEXTMETRIC tm;// text metrics
+        private IntPtr hDC;            // device context of the window, temporary
 
-        private NativeMethods.SIZE MonitorDimensions;//X Monitor size (available area)
-        internal NativeMethods.SIZE MsgOptDimensions;//X optimal text field size (see CalculateDimensions)
+        private NativeMethods.SIZE MonitorDimensions;// Monitor size (available area)
+        internal NativeMethods.SIZE MsgOptDimensions;// optimal text field size (see CalculateDimensions)
 
         private NativeMethods.SIZE MsgMaxDimensions;
         private NativeMethods.SIZE MsgMinDimensions;
-        private NativeMethods.SIZE DlgClientMaxDimensions;//X maximum client window size
-        internal NativeMethods.SIZE DlgClientMinDimensions;//X Minimum client window size
-        internal NativeMethods.SIZE DlgClientOptDimensions;//X optimal client window size
+        private NativeMethods.SIZE DlgClientMaxDimensions;// maximum client window size
+        internal NativeMethods.SIZE DlgClientMinDimensions;// Minimum client window size
+        internal NativeMethods.SIZE DlgClientOptDimensions;// optimal client window size
 
-        internal NativeMethods.SIZE TextInputDimensions;//X The text input box size
+        internal NativeMethods.SIZE TextInputDimensions;// The text input box size
 
-        //X Other numerical values
+        // Other numerical values
         private int MaxStringWidth;
         private int MaxMsgWidthFont;
         /// <summary>
@@ -57,31 +57,31 @@ namespace XMsgLib.Dlg.DlgClasses
         private int hzt_BtnMarginRight;
 
         private int vrt_TopMargin;
-        private int vrt_HRefHeight;//X link height
+        private int vrt_HRefHeight;// link height
         private int vrt_BtnHeight;
         private int vrt_ChkboxHeight;
         public int vrt_BtnMarginTop;
         private int vrt_BtnMarginBottom;
         public int vrt_ToolHeight;// =  vrt_BtnHeight + vrt_BtnMarginTop + vrt_BtnMarginBottom;
 
-        private int vrt_IconShift = 0;//X value may be positive or negative
+        private int vrt_IconShift = 0;// value may be positive or negative
         private int vrt_MsgShift = 0;
 
         private int vrt_MsgMarginBottom;
 
-        //X------------------------------------------------------------------------
+        //------------------------------------------------------------------------
         public DlgDimensions()
         {
-            StdUnit = new NativeMethods.SIZE(0, 0);//X Font unit
-            tm = new NativeMethods.TEXTMETRIC();//X text metrics
-            MonitorDimensions = new NativeMethods.SIZE(0, 0);//X Monitor Size (available)
+            StdUnit = new NativeMethods.SIZE(0, 0);// Font unit
+            tm = new NativeMethods.TEXTMETRIC();// text metrics
+            MonitorDimensions = new NativeMethods.SIZE(0, 0);// Monitor Size (available)
             MsgMaxDimensions = new NativeMethods.SIZE(0, 0);
             MsgMinDimensions = new NativeMethods.SIZE(0, 0);
-            MsgOptDimensions = new NativeMethods.SIZE(0, 0);//X optimal text field size
-            DlgClientMaxDimensions = new NativeMethods.SIZE(0, 0);//X maximum client window size
-            DlgClientMinDimensions = new NativeMethods.SIZE(0, 0);//X Minimum client window size
-            DlgClientOptDimensions = new NativeMethods.SIZE(0, 0);//X optimal client window size
-            TextInputDimensions = new NativeMethods.SIZE(0, 0);//X The text input box size
+            MsgOptDimensions = new NativeMethods.SIZE(0, 0);// optimal text field size
+            DlgClientMaxDimensions = new NativeMethods.SIZE(0, 0);// maximum client window size
+            DlgClientMinDimensions = new NativeMethods.SIZE(0, 0);// Minimum client window size
+            DlgClientOptDimensions = new NativeMethods.SIZE(0, 0);// optimal client window size
+            TextInputDimensions = new NativeMethods.SIZE(0, 0);// The text input box size
             IconSize = new NativeMethods.SIZE(0, 0);
             IconPos = new NativeMethods.SIZE(0, 0);
             MsgPos = new NativeMethods.SIZE(0, 0);
@@ -122,7 +122,7 @@ namespace XMsgLib.Dlg.DlgClasses
 
         public void SetHRefCtrlHeight(int h)
         {
-            vrt_HRefHeight = h;//X link height
+            vrt_HRefHeight = h;// link height
             DlgClientMinDimensions.cy += h;
         }
         public void SetBtnHeight(int h)
@@ -169,24 +169,24 @@ namespace XMsgLib.Dlg.DlgClasses
             }
 
             NativeMethods.SIZE dlgmaxsize;
-            dlgmaxsize.cx = dlgmaxsizex;//X user defined limit value
+            dlgmaxsize.cx = dlgmaxsizex;// user defined limit value
             dlgmaxsize.cy = dlgmaxsizey;
 
-            NativeMethods.GetTextMetrics(hDC, out tm);//x text metrics
+            NativeMethods.GetTextMetrics(hDC, out tm);// text metrics
             StdUnit.cx = tm.tmAveCharWidth;
             // StdUnit.cy is cap height rather than full line height, used to scale vertical
             // margins.
-            StdUnit.cy = tm.tmAscent-tm.tmInternalLeading;//X ascent minus internal leading
+            StdUnit.cy = tm.tmAscent-tm.tmInternalLeading;// ascent minus internal leading
 
             // At least 6 pixels per character, so a tiny font still gets a sensible wrap width: 6
             // times 70 is 420 pixels.
             MaxMsgWidthFont = Math.Max(6, tm.tmAveCharWidth) * MaxAvgCharsUnwrapped;
 
-            PreCalculateDimensions();//X first round
-            CalculateMsgMaxDimensions(dlgmaxsize);//x calculate the maximum client size
-            OptimizeMsgRectangle(msg);//X Calculate the optimal text size
+            PreCalculateDimensions();// first round
+            CalculateMsgMaxDimensions(dlgmaxsize);// calculate the maximum client size
+            OptimizeMsgRectangle(msg);// Calculate the optimal text size
 
-            PostCalculateDimensions();//X final round
+            PostCalculateDimensions();// final round
 
             if (hOldfont != IntPtr.Zero)
             {
@@ -194,7 +194,7 @@ namespace XMsgLib.Dlg.DlgClasses
             }
             NativeMethods.ReleaseDC(hMsgHWnd, hDC);
         }
-        private void PreCalculateDimensions()//X First Round
+        private void PreCalculateDimensions()// First Round
         {
             // Left margin is two average character widths bounded to 26..52 pixels: 8 pixel
             // characters give 26, 30 pixel characters give 52.
@@ -209,7 +209,7 @@ namespace XMsgLib.Dlg.DlgClasses
 
             DlgClientMinDimensions.cx = Math.Max(DlgClientMinDimensions.cx, hzt_TotalBtnWidth + hzt_BtnMarginLeft + hzt_BtnMarginRight);
 
-            //X width of at least 4 characters
+            // width of at least 4 characters
             DlgClientMinDimensions.cx = Math.Max(DlgClientMinDimensions.cx, tm.tmAveCharWidth * 4);
             // Reserves room for the input box, which starts half an icon width in from the left
             // margin.
@@ -219,7 +219,7 @@ namespace XMsgLib.Dlg.DlgClasses
             vrt_TopMargin = Math.Min(32, Math.Max(NativeMethods.GetSystemMetrics((int)Win32.SystemMetric.SM_CYHSCROLL), (int)(StdUnit.cy * 0.6)));
             vrt_BtnMarginTop = Math.Min(20, (int)(vrt_BtnHeight * 0.3));
             vrt_BtnMarginBottom = Math.Min(30, (int)(vrt_BtnHeight * 0.4));
-            //X tool bar height
+            // tool bar height
             vrt_ToolHeight = vrt_BtnHeight + vrt_BtnMarginTop + vrt_BtnMarginBottom;
                         
             vrt_IconShift = tm.tmInternalLeading;
@@ -230,7 +230,7 @@ namespace XMsgLib.Dlg.DlgClasses
             IconPos.cy = vrt_TopMargin + vrt_HRefHeight + vrt_IconShift;
             MsgPos.cy = vrt_TopMargin + vrt_HRefHeight + vrt_MsgShift;
 
-            //X minimum window height calculation
+            // minimum window height calculation
             vrt_MsgMarginBottom = Math.Min(32, Math.Max(NativeMethods.GetSystemMetrics((int)Win32.SystemMetric.SM_CYHSCROLL), (int)(StdUnit.cy * 0.5)));      
             // The minimum height adds one text line plus leading to the input box, check box and
             // tool bar, so at least one line of text shows.
@@ -238,16 +238,16 @@ namespace XMsgLib.Dlg.DlgClasses
                 MsgPos.cy + TextInputDimensions.cy + vrt_ChkboxHeight + vrt_ToolHeight + tm.tmHeight + tm.tmInternalLeading + tm.tmExternalLeading + vrt_MsgMarginBottom);
          }
       
-        private void CalculateMsgMaxDimensions(NativeMethods.SIZE dlgmaxsize)//X Second round
+        private void CalculateMsgMaxDimensions(NativeMethods.SIZE dlgmaxsize)// Second round
         {
-            DlgClientMaxDimensions.cx = MonitorDimensions.cx;//X monitor width
+            DlgClientMaxDimensions.cx = MonitorDimensions.cx;// monitor width
             // A positive limit caps the width at the monitor area; a negative one fixes it at its
             // absolute value even above the monitor area; zero keeps the monitor area.
             if (dlgmaxsize.cx > 0)
             {
                 DlgClientMaxDimensions.cx = Math.Min(dlgmaxsize.cx, DlgClientMaxDimensions.cx);
             }
-            else if (dlgmaxsize.cx != 0)//X fixed width
+            else if (dlgmaxsize.cx != 0)// fixed width
             {
                 DlgClientMaxDimensions.cx = Math.Abs(dlgmaxsize.cx);
                 DlgClientMinDimensions.cx = Math.Abs(dlgmaxsize.cx);
@@ -258,12 +258,12 @@ namespace XMsgLib.Dlg.DlgClasses
             DlgClientMaxDimensions.cx = Math.Max(DlgClientMaxDimensions.cx, DlgClientMinDimensions.cx);
             MsgMaxDimensions.cx = DlgClientMaxDimensions.cx - MsgPos.cx - hzt_RightMargin;
           
-            DlgClientMaxDimensions.cy = MonitorDimensions.cy;//X monitor height
+            DlgClientMaxDimensions.cy = MonitorDimensions.cy;// monitor height
             if (dlgmaxsize.cy > 0)
             {
                 DlgClientMaxDimensions.cy = Math.Min(dlgmaxsize.cy, DlgClientMaxDimensions.cy);
             }
-            else if (dlgmaxsize.cy != 0)//X fixed height
+            else if (dlgmaxsize.cy != 0)// fixed height
             {
                 DlgClientMaxDimensions.cy = Math.Abs(dlgmaxsize.cy);
                 DlgClientMinDimensions.cy = Math.Abs(dlgmaxsize.cy);
@@ -326,7 +326,7 @@ namespace XMsgLib.Dlg.DlgClasses
             return maxWidth;
         }
 
-        private void OptimizeMsgRectangle(string msg)//X second round calculation
+        private void OptimizeMsgRectangle(string msg)// second round calculation
         {
             // At least three average characters wide, so an empty or very short message still gets
             // a box.
@@ -339,8 +339,8 @@ namespace XMsgLib.Dlg.DlgClasses
             // One extra maximum character width gives slack so DT_WORDBREAK does not wrap the
             // widest line once more.
             rc.right = Math.Min(MaxStringWidth + tm.tmMaxCharWidth, MaxMsgWidthFont);
-            rc.right = Math.Min(rc.right, MsgMaxDimensions.cx);//X maximum width of the line
-            rc.right = Math.Max(rc.right, MsgMinDimensions.cx);//X minimum width
+            rc.right = Math.Min(rc.right, MsgMaxDimensions.cx);// maximum width of the line
+            rc.right = Math.Max(rc.right, MsgMinDimensions.cx);// minimum width
          
             uint uFormat = Win32.DT_CALCRECT | Win32.DT_WORDBREAK | Win32.DT_EXPANDTABS | Win32.DT_NOPREFIX;
             // With DT_WORDBREAK the width stays fixed and DrawText returns the wrapped height in
@@ -348,14 +348,14 @@ namespace XMsgLib.Dlg.DlgClasses
             NativeMethods.DrawText(hDC, msg, -1, ref rc, uFormat);
 
             MsgOptDimensions.cx = rc.right + Math.Min(20, tm.tmAveCharWidth);
-            MsgOptDimensions.cx = Math.Min(MsgOptDimensions.cx, MsgMaxDimensions.cx);//X maximum width of the line
-            MsgOptDimensions.cx = Math.Max(MsgOptDimensions.cx, MsgMinDimensions.cx);//X minimum width
+            MsgOptDimensions.cx = Math.Min(MsgOptDimensions.cx, MsgMaxDimensions.cx);// maximum width of the line
+            MsgOptDimensions.cx = Math.Max(MsgOptDimensions.cx, MsgMinDimensions.cx);// minimum width
             MsgOptDimensions.cy = rc.bottom + Math.Min(10, tm.tmInternalLeading);
-            MsgOptDimensions.cy = Math.Min(MsgOptDimensions.cy, MsgMaxDimensions.cy);//X maximum height
-            MsgOptDimensions.cy = Math.Max(MsgOptDimensions.cy, MsgMinDimensions.cy);//X minimum height
+            MsgOptDimensions.cy = Math.Min(MsgOptDimensions.cy, MsgMaxDimensions.cy);// maximum height
+            MsgOptDimensions.cy = Math.Max(MsgOptDimensions.cy, MsgMinDimensions.cy);// minimum height
         }
 
-        private void PostCalculateDimensions()//X The third round: final calculation
+        private void PostCalculateDimensions()// The third round: final calculation
         {
             // The text column is at least 100 pixels wide even for short messages.
             DlgClientOptDimensions.cx = MsgPos.cx + Math.Max(100, MsgOptDimensions.cx) + hzt_RightMargin;
@@ -384,18 +384,18 @@ namespace XMsgLib.Dlg.DlgClasses
                 DlgClientOptDimensions.cx = DlgClientMaxDimensions.cx;
             }
 
-            //X optimal client window height
+            // optimal client window height
             DlgClientOptDimensions.cy = MsgPos.cy + Math.Max(50, MsgOptDimensions.cy) + TextInputDimensions.cy +
                 vrt_ChkboxHeight + vrt_ToolHeight + vrt_MsgMarginBottom;
 
             // Tool bar, check box and input box stack upward from the bottom edge, each above the
             // previous.
-            ToolPos.cy = DlgClientOptDimensions.cy - vrt_ToolHeight;//X tool bar
-            ChkboxPos.cy = ToolPos.cy - vrt_ChkboxHeight;//X check box
+            ToolPos.cy = DlgClientOptDimensions.cy - vrt_ToolHeight;// tool bar
+            ChkboxPos.cy = ToolPos.cy - vrt_ChkboxHeight;// check box
             TextInputPos.cy = ChkboxPos.cy - TextInputDimensions.cy;
             // Text shorter than 1.5 icon heights is centred against the icon and the icon loses
             // its leading offset; e.g. 32 pixel icon and 16 pixel text move the text down 8.
-            if (MsgOptDimensions.cy < (int)(IconSize.cy * 1.5))//X if the text is small, move it down beside the icon
+            if (MsgOptDimensions.cy < (int)(IconSize.cy * 1.5))// if the text is small, move it down beside the icon
             {
                 MsgPos.cy = MsgPos.cy + (IconSize.cy - MsgOptDimensions.cy) / 2;
                 IconPos.cy = (IconPos.cy - vrt_IconShift);

@@ -1,5 +1,5 @@
 using System;
-using System.Security.Permissions;//X this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
+using System.Security.Permissions;// this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
 using System.Runtime.InteropServices;
 using XMsgLib.Dlg.DlgClasses;
 

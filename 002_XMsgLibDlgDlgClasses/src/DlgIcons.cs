@@ -1,5 +1,5 @@
 using System;
-using System.Security.Permissions;//X this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
+using System.Security.Permissions;// this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
 
 namespace XMsgLib.Dlg.DlgClasses
 {
@@ -12,7 +12,7 @@ namespace XMsgLib.Dlg.DlgClasses
         public int dwStyle;
         public DlgIcon[] dlgicon;
 
-        protected int IconCount;//X Number of icons
+        protected int IconCount;// Number of icons
         public DlgIcons(int IconCount)
         {
             this.IconCount = IconCount;
@@ -33,19 +33,19 @@ namespace XMsgLib.Dlg.DlgClasses
             int iconid;
             switch (dwTargetStyle)
             {
-                case Win32.MB_USERICON://X 0x0080
+                case Win32.MB_USERICON:// 0x0080
                     iconid = 0;
                     break;
-                case Win32.MB_ICONINFORMATION://X 0x0040
+                case Win32.MB_ICONINFORMATION:// 0x0040
                     iconid = 4;
                     break;
-                case Win32.MB_ICONWARNING://X 0x0030
+                case Win32.MB_ICONWARNING:// 0x0030
                     iconid = 3;
                     break;
-                case Win32.MB_ICONQUESTION://X 0x0020
+                case Win32.MB_ICONQUESTION:// 0x0020
                     iconid = 2;
                     break;
-                case Win32.MB_ICONSTOP://X 0x0010
+                case Win32.MB_ICONSTOP:// 0x0010
                     iconid = 1;
                     break;
                 default:
@@ -104,7 +104,7 @@ namespace XMsgLib.Dlg.DlgClasses
         /// </summary>
         public int SetUserIcon(IntPtr hwnd)
         {
-            int iconid = 0;//X [0]
+            int iconid = 0;// [0]
             if (isuserdefined)
             {
                 dlgicon[iconid].SetIcon(hwnd);

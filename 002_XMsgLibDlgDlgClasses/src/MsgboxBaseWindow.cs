@@ -3,7 +3,7 @@ using System.Text;
 using System.Runtime.InteropServices.ComTypes;
 using XMsgLib.Dlg.DlgClasses;
 using System.Runtime.InteropServices;
-using System.Security.Permissions;//X this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
+using System.Security.Permissions;// this is used to refer to SecurityAction.LinkDemand, UnmanagedCode = true
 
 namespace XMsgLib.Dlg.DlgClasses
 {
@@ -21,7 +21,7 @@ namespace XMsgLib.Dlg.DlgClasses
         internal NativeMethods.POINT parentpos;
         internal NativeMethods.MONITORINFOEX monitorinfo;
 
-        //X------------------------------------------------------------------------
+        //------------------------------------------------------------------------
         public MsgboxBaseWindow()
         {
             hwnd = IntPtr.Zero;
@@ -67,13 +67,13 @@ namespace XMsgLib.Dlg.DlgClasses
             NativeMethods.GetWindowText(hwnd, windowTextBuilder, windowTextBuilder.Capacity);
             windowtext = windowTextBuilder.ToString();
 
-            NativeMethods.GetWindowRect(hwnd, ref rect);//X window rectangle in screen coordinates
-            NativeMethods.GetClientRect(hwnd, ref clientrect);//x client rectangle
+            NativeMethods.GetWindowRect(hwnd, ref rect);// window rectangle in screen coordinates
+            NativeMethods.GetClientRect(hwnd, ref clientrect);// client rectangle
             parentpos.x = rect.left;
             parentpos.y = rect.top;
             // Converts the window's top left to parent coordinates; with no parent the values may
             // stay screen coordinates.
-            NativeMethods.ScreenToClient(hParent, ref parentpos);//X position relative to the parent window
+            NativeMethods.ScreenToClient(hParent, ref parentpos);// position relative to the parent window
 
             // Nearest monitor is used so a window off every screen still gets valid monitor info.
             IntPtr hmonitor = NativeMethods.MonitorFromWindow(hwnd, (uint)Win32.MonitorFromWindow.MONITOR_DEFAULTTONEAREST);
@@ -109,7 +109,7 @@ namespace XMsgLib.Dlg.DlgClasses
         public void PositionWindow(int X, int Y, int Width, int Height, uint uFlags, int RelativeToDisplay)
         {
             NativeMethods.POINT dmpos = new NativeMethods.POINT(0, 0);
-            //X with RelativeToDisplay != 0 the position is taken relative to the monitor the window is on
+            // with RelativeToDisplay != 0 the position is taken relative to the monitor the window is on
             if (RelativeToDisplay != 0)
             {
                 NativeMethods.DEVMODE dm;
