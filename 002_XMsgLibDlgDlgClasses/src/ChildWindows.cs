@@ -308,7 +308,7 @@ namespace XMsgLib.Dlg.DlgClasses
   class LabelCtrl : AuxCtrl
   {
     public LabelCtrl()
-    { AssignCtrlFont("", 0, 0, 1, 0, 0, 1);
+    { AssignCtrlFont("", 0, 0, 1, 0, 0, NativeMethods.DEFAULT_CHARSET);
       r.left = 10;
       r.top = 2;
     }
@@ -335,7 +335,7 @@ namespace XMsgLib.Dlg.DlgClasses
     public TextBox()
     { ctrlstyle = 0;
       defaultvalue="";
-      AssignCtrlFont("", 0, 0, 0, 0, 0, 1);
+      AssignCtrlFont("", 0, 0, 0, 0, 0, NativeMethods.DEFAULT_CHARSET);
       r.left = 10;
       r.top = 2;
     }
@@ -380,7 +380,7 @@ namespace XMsgLib.Dlg.DlgClasses
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
     public CheckBox()
     { ctrlfontcolor = Color.FromArgb(128, 48, 48).ToArgb();
-      AssignCtrlFont("", 0, 0, 0, 0, 0, 1);
+      AssignCtrlFont("", 0, 0, 0, 0, 0, NativeMethods.DEFAULT_CHARSET);
     }
 
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
@@ -423,7 +423,7 @@ namespace XMsgLib.Dlg.DlgClasses
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
     public HRefLabel()
     { hcursor = NativeMethods.LoadCursor(IntPtr.Zero, NativeMethods.IDC_HAND);
-      AssignCtrlFont("", 0, 0, 0, 1, 0, 1);
+      AssignCtrlFont("", 0, 0, 0, 1, 0, NativeMethods.DEFAULT_CHARSET);
       ctrlfontcolor = Color.FromArgb(128, 128, 255).ToArgb();
       r.left = 10;
       r.top = 2;
@@ -492,7 +492,7 @@ namespace XMsgLib.Dlg.DlgClasses
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
     public MsgboxButton()
     { enabled=true;
-      AssignCtrlFont("", 0, 0, 0, 0, 0, 1);
+      AssignCtrlFont("", 0, 0, 0, 0, 0, NativeMethods.DEFAULT_CHARSET);
     }
 
     /// <summary>

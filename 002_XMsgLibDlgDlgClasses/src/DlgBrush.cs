@@ -61,7 +61,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = NativeMethods.CreateSolidBrush(crColor);
             releasehandle = true;
-            BrushOrg = 1;
+            BrushOrg = FixedValues.BRUSH_ORG_SOLID;
             return hBrush; 
         }
 
@@ -70,7 +70,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = NativeMethods.GetStockObject(stockobjectindex);
             releasehandle = true;
-            BrushOrg = 2;
+            BrushOrg = FixedValues.BRUSH_ORG_SYSTEM;
             return hBrush; 
         }
 
@@ -83,7 +83,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = NativeMethods.GetSysColorBrush(syscolorindex);
             releasehandle = false;
-            BrushOrg = 2;
+            BrushOrg = FixedValues.BRUSH_ORG_SYSTEM;
             return hBrush; 
         }
 
@@ -92,7 +92,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = NativeMethods.CreateHatchBrush(hatchstyle, crColor);
             releasehandle = true;
-            BrushOrg = 3;
+            BrushOrg = FixedValues.BRUSH_ORG_HATCH;
             return hBrush; 
         }
 
@@ -113,7 +113,7 @@ namespace XMsgLib.Dlg.DlgClasses
                 NativeMethods.FreeLibrary(hModule);
             }
             releasehandle = true;
-            BrushOrg = 4;
+            BrushOrg = FixedValues.BRUSH_ORG_RES;
             return hBrush; 
         }
 
@@ -132,7 +132,7 @@ namespace XMsgLib.Dlg.DlgClasses
                 NativeMethods.DeleteObject(hbitmap);
             }
             releasehandle = true;
-            BrushOrg = 5;
+            BrushOrg = FixedValues.BRUSH_ORG_BITMAP;
             return hBrush;
         }
 
@@ -141,7 +141,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = NativeMethods.CreatePatternBrush(hbmp);
             releasehandle = true;
-            BrushOrg = 5;
+            BrushOrg = FixedValues.BRUSH_ORG_BITMAP;
             return hBrush;
         }
         /// <summary>
@@ -152,7 +152,7 @@ namespace XMsgLib.Dlg.DlgClasses
             ResetObject();
             hBrush = hNewBrush;
             releasehandle = false;
-            BrushOrg = 6;
+            BrushOrg = FixedValues.BRUSH_ORG_BRUSH;
             return hBrush; 
         }
     }

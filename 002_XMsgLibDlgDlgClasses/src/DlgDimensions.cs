@@ -32,14 +32,14 @@ namespace XMsgLib.Dlg.DlgClasses
         /// <summary>
         /// Fractions of the monitor the dialog may use: at 1920 by 1080 the limit is 1536 by 756.
         /// </summary>
-        public double MonitorEffectWidth = 0.8;
-        public double MonitorEffectHeight = 0.7;
+        public double MonitorEffectWidth = FixedValues.MONITOR_EFFECT_WIDTH;
+        public double MonitorEffectHeight = FixedValues.MONITOR_EFFECT_HEIGHT;
 
         /// <summary>
         /// Widest unwrapped line in average characters; with an 8 pixel average width the text is
         /// at most 560 pixels wide.
         /// </summary>
-        public int MaxAvgCharsUnwrapped = 70;
+        public int MaxAvgCharsUnwrapped = FixedValues.MAX_AVG_CHARS_UNWRAPPED;
 
         private NativeMethods.SIZE IconSize;
 

@@ -34,22 +34,22 @@ namespace XMsgLib.Dlg.DlgClasses
             switch (dwTargetStyle)
             {
                 case Win32.MB_USERICON:// 0x0080
-                    iconid = 0;
+                    iconid = FixedValues.ICON_ID_USER;
                     break;
                 case Win32.MB_ICONINFORMATION:// 0x0040
-                    iconid = 4;
+                    iconid = FixedValues.ICON_ID_ASTERISK;
                     break;
                 case Win32.MB_ICONWARNING:// 0x0030
-                    iconid = 3;
+                    iconid = FixedValues.ICON_ID_EXCLAMATION;
                     break;
                 case Win32.MB_ICONQUESTION:// 0x0020
-                    iconid = 2;
+                    iconid = FixedValues.ICON_ID_QUESTION;
                     break;
                 case Win32.MB_ICONSTOP:// 0x0010
-                    iconid = 1;
+                    iconid = FixedValues.ICON_ID_HAND;
                     break;
                 default:
-                    iconid = - 1;
+                    iconid = FixedValues.ICON_ID_INVALID;
                     break;
             }
             return iconid;
@@ -59,7 +59,7 @@ namespace XMsgLib.Dlg.DlgClasses
         {
             int iconid = TargetStyleToIconId(dwTargetStyle);
             // Styles without an icon map to -1 and are ignored.
-            if (iconid >= 0 && iconid < 5)
+            if (iconid >= 0 && iconid < FixedValues.ICON_ID_COUNT)
             {
                 dlgicon[iconid].LoadIconFromHicon(hIcon);
             }
@@ -69,7 +69,7 @@ namespace XMsgLib.Dlg.DlgClasses
         {
             IntPtr hIcon = IntPtr.Zero;
             int iconid = TargetStyleToIconId(dwTargetStyle);
-            if (iconid >= 0 && iconid < 5)
+            if (iconid >= 0 && iconid < FixedValues.ICON_ID_COUNT)
             {
                 hIcon = dlgicon[iconid].LoadIconFromIconFile(iconfile);
             }
@@ -81,7 +81,7 @@ namespace XMsgLib.Dlg.DlgClasses
         {
             IntPtr hIcon = IntPtr.Zero;
             int iconid = TargetStyleToIconId(dwTargetStyle);
-            if (iconid >= 0 && iconid < 5)
+            if (iconid >= 0 && iconid < FixedValues.ICON_ID_COUNT)
             {
                 hIcon = dlgicon[iconid].LoadIconFromFileType(filetype);
             }
@@ -92,7 +92,7 @@ namespace XMsgLib.Dlg.DlgClasses
         {
             IntPtr hIcon = IntPtr.Zero;
             int iconid = TargetStyleToIconId(dwTargetStyle);
-            if (iconid >= 0 && iconid < 5)
+            if (iconid >= 0 && iconid < FixedValues.ICON_ID_COUNT)
             {
                 hIcon = dlgicon[iconid].LoadIconFromResourceFile(resourcefile, iconindex);
             }
@@ -104,7 +104,7 @@ namespace XMsgLib.Dlg.DlgClasses
         /// </summary>
         public int SetUserIcon(IntPtr hwnd)
         {
-            int iconid = 0;// [0]
+            int iconid = FixedValues.ICON_ID_USER;
             if (isuserdefined)
             {
                 dlgicon[iconid].SetIcon(hwnd);
@@ -121,7 +121,7 @@ namespace XMsgLib.Dlg.DlgClasses
             int iconid = TargetStyleToIconId(dwStyle);
             // The user icon in slot 0 is always set; stock-style slots are set only when
             // isuserdefined is true.
-            if ((iconid == 0) || (iconid >= 0 && iconid < 5 && isuserdefined==true))
+            if ((iconid == FixedValues.ICON_ID_USER) || (iconid >= 0 && iconid < FixedValues.ICON_ID_COUNT && isuserdefined==true))
             {
                 dlgicon[iconid].SetIcon(hwnd);
             }

@@ -161,7 +161,7 @@ namespace XMsgLib.Dlg.DlgClasses
 
     public void ResetTooltips()
     { // internals
-      for(int i=0; i<14; i++)
+      for(int i=0; i<FixedValues.BUTTON_TYPE_COUNT; i++)
         dlgbutton[i].AssignCtrlToolTip("");
     }
 
