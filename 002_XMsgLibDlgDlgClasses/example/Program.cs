@@ -94,7 +94,7 @@ namespace XMsgLib.Example
             Console.WriteLine("tool bar at {0},{1}; check box at {2},{3}; text input at {4},{5}, {6} x {7}", dim.ToolPos.cx, dim.ToolPos.cy, dim.ChkboxPos.cx, dim.ChkboxPos.cy, dim.TextInputPos.cx, dim.TextInputPos.cy, dim.TextInputDimensions.cx, dim.TextInputDimensions.cy);
             Console.WriteLine("label {0} x {1}; text box {2} x {3}; check box {4} x {5}; link {6} x {7}", input.labelctrl.r.right, input.labelctrl.r.bottom, input.textbox.r.right, input.textbox.r.bottom, check.r.right, check.r.bottom, link.r.right, link.r.bottom);
             foreach (MsgboxButton button in buttons.dlgbutton)
-                if (NativeMethods.WEx(button.hwnd))
+                if (NativeMethods.WindowExists(button.hwnd))
                     Console.WriteLine("button {0} \"{1}\" at {2},{3}", button.ctrlid, button.windowtext, button.parentpos.x, button.parentpos.y);
             Console.WriteLine("icon set: {0}; background brush usable: {1}", icons.dlgicon[0].hIcon != IntPtr.Zero, colors.dlgcolor[FixedValues.DLGCOLOR_MAIN].BrushValid());
         }

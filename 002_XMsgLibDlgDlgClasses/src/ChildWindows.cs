@@ -36,7 +36,7 @@ namespace XMsgLib.Dlg.DlgClasses
       hcursor = IntPtr.Zero;
       // The tooltip window belongs to this object, not to the control, so it is destroyed here
       // rather than with the parent dialog.
-      if (NativeMethods.WEx(tt_hwnd)) NativeMethods.DestroyWindow(tt_hwnd);
+      if (NativeMethods.WindowExists(tt_hwnd)) NativeMethods.DestroyWindow(tt_hwnd);
       ctrlfont.Dispose();
       base.Dispose(disposing);
     }
@@ -46,7 +46,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// parent dialog.
     /// </summary>
     public void DestroyChildWindow()
-    { if (NativeMethods.WEx(tt_hwnd))
+    { if (NativeMethods.WindowExists(tt_hwnd))
       { NativeMethods.DestroyWindow(tt_hwnd);
       }
       AssignHWnd(IntPtr.Zero);
@@ -65,18 +65,18 @@ namespace XMsgLib.Dlg.DlgClasses
     public void CreateTooltip()
     { NativeMethods.TOOLINFO ti;
 
-      if (!NativeMethods.WEx(hwnd))
+      if (!NativeMethods.WindowExists(hwnd))
       { /* control is undefined */
       }
       else
-      { if (NativeMethods.WEx(tt_hwnd))
+      { if (NativeMethods.WindowExists(tt_hwnd))
           NativeMethods.DestroyWindow(tt_hwnd);
         if (tt_text.Length == 0)
         { /* tooltip is undefined */
         }
         else
         { tt_hwnd = NativeMethods.CreateWindowEx(0, "tooltips_class32", "", NativeMethods.WS_POPUP|NativeMethods.TTS_ALWAYSTIP|NativeMethods.TTS_NOPREFIX|NativeMethods.TTS_BALLOON, NativeMethods.CW_USEDEFAULT, NativeMethods.CW_USEDEFAULT, NativeMethods.CW_USEDEFAULT, NativeMethods.CW_USEDEFAULT, hParent, IntPtr.Zero, NativeMethods.GetModuleHandle(null), IntPtr.Zero);
-          if (!NativeMethods.WEx(tt_hwnd))
+          if (!NativeMethods.WindowExists(tt_hwnd))
           { /* couldn't create winHandle */
             return;
           }
@@ -110,7 +110,7 @@ namespace XMsgLib.Dlg.DlgClasses
     public override void AssignHWnd(IntPtr hWindow)
     { base.AssignHWnd(hWindow);
 
-      if (NativeMethods.WEx(hwnd))
+      if (NativeMethods.WindowExists(hwnd))
       { ctrlid = NativeMethods.GetDlgCtrlID(hwnd);
         // href must be set before the handle is assigned; setting it later leaves the control
         // without the hand cursor and the notify style.
@@ -144,7 +144,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// rectangle; the caller can then skip the default cursor.
     /// </summary>
     public bool CtrlCursorSet()
-    { if (!NativeMethods.VPtr(hcursor))
+    { if (!NativeMethods.ValidPointer(hcursor))
         return(false);
 
       NativeMethods.POINT pt = new NativeMethods.POINT(0, 0);
@@ -165,7 +165,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// </summary>
     public virtual bool CtrlClickProcessed(int wParam, IntPtr lParam)
     { long lvalue = (wParam&0xffff0000)>>16;
-      if(lvalue==0 && lParam == hwnd && NativeMethods.WEx(hwnd))
+      if(lvalue==0 && lParam == hwnd && NativeMethods.WindowExists(hwnd))
       { if (href.Length > 0)
           NativeMethods.ShellExecute(IntPtr.Zero, "open", href.ToString(), null, null, NativeMethods.SW_SHOW);
         // A click on this control counts as handled even without a link.
@@ -201,15 +201,15 @@ namespace XMsgLib.Dlg.DlgClasses
     }
 
     public void SetWindowFont()
-    { if (NativeMethods.WEx(hwnd))
-      { if (NativeMethods.VPtr(ctrlfont.hfont))
+    { if (NativeMethods.WindowExists(hwnd))
+      { if (NativeMethods.ValidPointer(ctrlfont.hfont))
           NativeMethods.SendMessage(hwnd, NativeMethods.WM_SETFONT, ctrlfont.hfont, new IntPtr(1));
       }
     }
 
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
     public void SetClientWindowPos(int X, int Y, int Width, int Height, uint uFlags)
-    { if (!NativeMethods.WEx(hwnd))
+    { if (!NativeMethods.WindowExists(hwnd))
       { /* control is undefined */
       }
       else
@@ -410,7 +410,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// </summary>
     public override bool CtrlClickProcessed(int wParam, IntPtr lParam)
     { long lvalue = (wParam&0xffff0000)>>16;
-      if(lvalue==0 && lParam == hwnd && NativeMethods.WEx(hwnd))
+      if(lvalue==0 && lParam == hwnd && NativeMethods.WindowExists(hwnd))
       { checkstate = !checkstate;
         return(true);
       }
@@ -459,7 +459,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// Destroys only windows this object made itself; handles it merely adopted are left alone.
     /// </summary>
     public void DestroyStaticWindow()
-    { if (createdinternally && NativeMethods.WEx(hwnd))
+    { if (createdinternally && NativeMethods.WindowExists(hwnd))
       { NativeMethods.DestroyWindow(hwnd);
         AssignHWnd(IntPtr.Zero);
         createdinternally = false;
@@ -499,7 +499,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// force enables the button no matter what; otherwise the enabled flag decides.
     /// </summary>
     public void EnableButton(bool force)
-    { if (NativeMethods.WEx(hwnd))
+    { if (NativeMethods.WindowExists(hwnd))
       { if(force)
           NativeMethods.EnableWindow(hwnd, true);
         else
@@ -520,14 +520,14 @@ namespace XMsgLib.Dlg.DlgClasses
     /// text stays otherwise.
     /// </summary>
     public void SetButtonCaption()
-    { if(NativeMethods.WEx(hwnd))
+    { if(NativeMethods.WindowExists(hwnd))
         if(isuserdefinedwindowtext != 0)
           NativeMethods.SetDlgItemText(hParent, ctrlid, customcaption);
     }
 
     [SecurityPermission(SecurityAction.LinkDemand, UnmanagedCode=true)]
     public void MoveButton(int moveX, int absY)
-    { if (NativeMethods.WEx(hwnd))
+    { if (NativeMethods.WindowExists(hwnd))
       { NativeMethods.GetWindowRect(hwnd,ref rect);
         // The horizontal shift is applied in screen space and then mapped to the parent's client
         // space; the y coordinate is taken as absolute.

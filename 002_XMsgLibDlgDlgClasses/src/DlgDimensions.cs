@@ -275,10 +275,10 @@ namespace XMsgLib.Dlg.DlgClasses
             {
                 if (TextInputDimensions.cy > 0)
                 {
-                    int tctxt = Math.Max(0, TextInputDimensions.cy - Math.Max(16,
+                    int newTextInputHeight = Math.Max(0, TextInputDimensions.cy - Math.Max(16,
                         DlgClientMinDimensions.cy - DlgClientMaxDimensions.cy));
-                    DlgClientMinDimensions.cy -= TextInputDimensions.cy + tctxt;
-                    TextInputDimensions.cy = tctxt;
+                    DlgClientMinDimensions.cy -= TextInputDimensions.cy + newTextInputHeight;
+                    TextInputDimensions.cy = newTextInputHeight;
                 }
 
                 // The dialog height is then pinned to the maximum even if the input box cannot

@@ -95,13 +95,13 @@ namespace XMsgLib.Dlg.DlgClasses
         }
 
         /// <summary>
-        /// Sends STM_SETICON only when the window exists and the handle passes the VPtr check.
+        /// Sends STM_SETICON only when the window exists and the icon handle is not zero.
         /// </summary>
         public void SetIcon(IntPtr hwnd)
         {
-            if (NativeMethods.WEx(hwnd))
+            if (NativeMethods.WindowExists(hwnd))
             {
-                if (NativeMethods.VPtr(hIcon))
+                if (NativeMethods.ValidPointer(hIcon))
                 {
                     NativeMethods.SendMessage(hwnd,
                         (int)Win32.STM_SETICON,

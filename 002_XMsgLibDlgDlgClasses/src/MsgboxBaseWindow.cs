@@ -51,7 +51,7 @@ namespace XMsgLib.Dlg.DlgClasses
             // Old state is cleared first, so an invalid handle leaves the object empty rather than
             // holding the previous window.
             ResetObject();
-            if (NativeMethods.WEx(hWindow))
+            if (NativeMethods.WindowExists(hWindow))
             {
                 hwnd = hWindow;
                 RequeryWindow();

@@ -232,9 +232,9 @@ namespace XMsgLib.Dlg.DlgClasses
 
         #region Helpers
         /// <summary>True when the handle is a live window.</summary>
-        internal static bool WEx(IntPtr hwnd) { return IsWindow(hwnd) != 0; }
+        internal static bool WindowExists(IntPtr hwnd) { return IsWindow(hwnd) != 0; }
         /// <summary>True for a non-zero handle.</summary>
-        internal static bool VPtr(IntPtr handle) { return handle != IntPtr.Zero; }
+        internal static bool ValidPointer(IntPtr handle) { return handle != IntPtr.Zero; }
         #endregion
 
         #region user32

@@ -93,11 +93,11 @@ namespace XMsgLib.Dlg.DlgClasses
         dlgbutton[i].EnableButton(false);
 
       for(int i=0; i<BtnCount; i++)
-        if(i!=8 && NativeMethods.WEx(dlgbutton[i].hwnd) && dlgbutton[i].enabled)
+        if(i!=8 && NativeMethods.WindowExists(dlgbutton[i].hwnd) && dlgbutton[i].enabled)
           return;
 
       for(int i=0; i<BtnCount; i++)
-        if(i!=8 && NativeMethods.WEx(dlgbutton[i].hwnd))
+        if(i!=8 && NativeMethods.WindowExists(dlgbutton[i].hwnd))
         { dlgbutton[i].EnableButton(true);
           break;
         }
@@ -127,7 +127,7 @@ namespace XMsgLib.Dlg.DlgClasses
       int maxId=-1;
 
       for(int i=0; i<NativeMethods.MbButtonCount; i++)
-        if(NativeMethods.WEx(dlgbutton[i].hwnd) && maxX<dlgbutton[i].parentpos.x)
+        if(NativeMethods.WindowExists(dlgbutton[i].hwnd) && maxX<dlgbutton[i].parentpos.x)
         { maxX = dlgbutton[i].parentpos.x;
           maxId = i;
         }
@@ -175,7 +175,7 @@ namespace XMsgLib.Dlg.DlgClasses
       int nMax=0;
 
       for(int i=0; i<NativeMethods.MbButtonCount; i++)
-        if(NativeMethods.WEx(dlgbutton[i].hwnd))
+        if(NativeMethods.WindowExists(dlgbutton[i].hwnd))
         { nMin = Math.Min(nMin,dlgbutton[i].rect.left);
           nMax = Math.Max(nMax,dlgbutton[i].rect.right);
         }
@@ -282,7 +282,7 @@ namespace XMsgLib.Dlg.DlgClasses
     /// A custom brush is used only when it has been switched on and a brush handle exists.
     /// </summary>
     public bool BrushValid()
-    { return(isuserdefinedbackcolor && NativeMethods.VPtr(brush.hBrush));
+    { return(isuserdefinedbackcolor && NativeMethods.ValidPointer(brush.hBrush));
     }
   }
 

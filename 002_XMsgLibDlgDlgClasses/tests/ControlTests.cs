@@ -57,7 +57,7 @@ namespace XMsgLib.Tests
             Assert.NotEqual(IntPtr.Zero, link.hcursor);
             Assert.NotEqual(0, GetWindowLong(link.hwnd, GWL_STYLE) & (int)SS_NOTIFY);
             link.CreateTooltip();
-            Assert.True(WEx(link.tt_hwnd));
+            Assert.True(WindowExists(link.tt_hwnd));
             bool clicked = false;
             string output = Dialog.NativeOutput(() => clicked = link.CtrlClickProcessed(0, link.hwnd));
             Assert.True(clicked);
@@ -139,8 +139,8 @@ namespace XMsgLib.Tests
             Assert.Equal(new[] { 1, 2, 9 }, new[] { GetDlgCtrlID(ok.hwnd), GetDlgCtrlID(cancel.hwnd), GetDlgCtrlID(help.hwnd) });
             Assert.Equal(new[] { "Go", "Button2" }, new[] { Dialog.Text(ok.hwnd), Dialog.Text(cancel.hwnd) });
             Assert.Equal(hfont, SendMessage(ok.hwnd, Dialog.WM_GETFONT, IntPtr.Zero, IntPtr.Zero));
-            Assert.True(WEx(cancel.tt_hwnd));
-            Assert.False(WEx(ok.tt_hwnd));
+            Assert.True(WindowExists(cancel.tt_hwnd));
+            Assert.False(WindowExists(ok.tt_hwnd));
             Assert.True(Dialog.Enabled(ok.hwnd));
             Assert.False(Dialog.Enabled(cancel.hwnd));
 

@@ -73,7 +73,7 @@ namespace XMsgLib.Tests
             Assert.Equal(0, GetWindowLong(icon.hwnd, GWL_STYLE) & (int)SS_NOTIFY);
             IntPtr made = msg.hwnd;
             statics.DestroyStaticWindows();
-            Assert.False(WEx(made));
+            Assert.False(WindowExists(made));
             Assert.False(msg.createdinternally);
             Assert.Equal(IntPtr.Zero, msg.hwnd);
             DestroyWindow(dlg);
@@ -87,7 +87,7 @@ namespace XMsgLib.Tests
             var statics = new DlgStaticWindows(FixedValues.STW_COUNT);
             statics.stw[FixedValues.STW_FOOTER].AssignHWnd(adopted);
             statics.Dispose();
-            Assert.True(WEx(adopted));
+            Assert.True(WindowExists(adopted));
             DestroyWindow(dlg);
         }
     }
