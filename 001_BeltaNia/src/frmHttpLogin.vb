@@ -35,7 +35,7 @@ Public Class frmHttpLogin
         CheckRadio()
 
         Try
-            Dim newResp As String = CStr(MakeWebLoginRequest(txtMobileno.Text, "auth " & txtPin.Text))
+            Dim newResp As String = MakeWebLoginRequest(txtMobileno.Text, "auth " & txtPin.Text)
             If newResp.Contains("True") Then
                 Dim LoginResp() = newResp.Split(",")
                 Dim BalAmt As String

@@ -134,7 +134,7 @@ namespace XMsgLib.Dlg.DlgClasses
         hcursor=IntPtr.Zero;
       }
       else
-      { href=newhref.ToString();
+      { href=newhref;
         AssignCtrlToolTip(href);
       }
     }
@@ -167,7 +167,7 @@ namespace XMsgLib.Dlg.DlgClasses
     { long lvalue = (wParam&0xffff0000)>>16;
       if(lvalue==0 && lParam == hwnd && NativeMethods.WindowExists(hwnd))
       { if (href.Length > 0)
-          NativeMethods.ShellExecute(IntPtr.Zero, "open", href.ToString(), null, null, NativeMethods.SW_SHOW);
+          NativeMethods.ShellExecute(IntPtr.Zero, "open", href, null, null, NativeMethods.SW_SHOW);
         // A click on this control counts as handled even without a link.
         return(true);
       }

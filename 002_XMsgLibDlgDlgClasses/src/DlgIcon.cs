@@ -104,7 +104,7 @@ namespace XMsgLib.Dlg.DlgClasses
                 if (NativeMethods.ValidPointer(hIcon))
                 {
                     NativeMethods.SendMessage(hwnd,
-                        (int)Win32.STM_SETICON,
+                        Win32.STM_SETICON,
                         hIcon,
                         new IntPtr(0));
                 }
