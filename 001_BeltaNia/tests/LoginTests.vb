@@ -1,4 +1,4 @@
-' The login window's jobs (B1 to B5) against stubs/recharge, which the README's test command starts
+' The login window's tests against stubs/recharge, which the README's test command starts
 ' on the port that App.config names. Message boxes are closed by a timer, and their texts read.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -70,7 +70,7 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub B1_StartOpensTheLoginWindowWithServer1Chosen()
+    Public Sub StartOpensTheLoginWindowWithServer1Chosen()
         Dim title As String = Nothing, picture As Image = Nothing, icon As Icon = Nothing, server1 As Boolean
         Assert.True(RunProgram(Sub(login)
                                    title = login.Text
@@ -86,7 +86,7 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub B2_LoginOpensTheMainWindowWithTheBalance()
+    Public Sub LoginOpensTheMainWindowWithTheBalance()
         Dim shown As List(Of String) = Nothing, balance As String = Nothing, mainVisible, loginVisible As Boolean
         Assert.True(RunProgram(Sub(login)
                                    shown = ClickLogin(login, Mobile, Pin)
@@ -104,7 +104,7 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub B3_RememberKeepsThePinAndTheNextStartFillsItIn()
+    Public Sub RememberKeepsThePinAndTheNextStartFillsItIn()
         ' A PIN kept in plain text by an earlier version is still filled in.
         Application.UserAppDataRegistry.SetValue("regRemember", True)
         Application.UserAppDataRegistry.SetValue("regPIN", "4321")
@@ -134,7 +134,7 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub B4_TheChosenServerIsAsked()
+    Public Sub TheChosenServerIsAsked()
         Dim login = NewLogin()
         login.rbserver2.Checked = True
         Assert.Equal({"Login|False,Wrong PIN for " & Mobile}, ClickLogin(login, Mobile, "0000"))
@@ -150,7 +150,7 @@ Public Class LoginTests
     End Sub
 
     <Fact>
-    Public Sub B5_CloseEndsTheProgram()
+    Public Sub CloseEndsTheProgram()
         Assert.True(RunProgram(Sub(login) login.btnClose.PerformClick()))
     End Sub
 

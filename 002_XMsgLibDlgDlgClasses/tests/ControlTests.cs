@@ -5,7 +5,7 @@ using static XMsgLib.Dlg.DlgClasses.NativeMethods;
 
 namespace XMsgLib.Tests
 {
-    /// <summary>X3 auxiliary controls and X4 buttons.</summary>
+    /// <summary>Auxiliary controls and buttons.</summary>
     public class ControlTests
     {
         private static RECT Rect(IntPtr hwnd)
@@ -16,7 +16,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X3_AuxiliaryControlsAreMadeSizedToTheirCaptions()
+        public void AuxiliaryControlsAreMadeSizedToTheirCaptions()
         {
             IntPtr dlg = Dialog.Create(1);
             var input = new TextInput();
@@ -66,7 +66,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X3_OnlyAClickOnTheControlCountsAndTheStartStateIsSet()
+        public void OnlyAClickOnTheControlCountsAndTheStartStateIsSet()
         {
             IntPtr dlg = Dialog.Create();
             var check = new CheckBox();
@@ -84,7 +84,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X3_ABlankHrefClearsTheLinkItsTooltipAndCursor()
+        public void ABlankHrefClearsTheLinkItsTooltipAndCursor()
         {
             var link = new HRefLabel();
             link.AssignCtrlHref("http://help.example/");
@@ -97,7 +97,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X3_AnEmptyCaptionMakesNoControl()
+        public void AnEmptyCaptionMakesNoControl()
         {
             IntPtr dlg = Dialog.Create();
             var label = new LabelCtrl();
@@ -120,7 +120,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X4_DlgButtonsSetsUpLocatesMeasuresInsertsAndMovesButtons()
+        public void DlgButtonsSetsUpLocatesMeasuresInsertsAndMovesButtons()
         {
             IntPtr dlg = Dialog.Create(1, 2, 9);
             DlgButtons buttons = Located(dlg);
@@ -162,7 +162,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X4_AllDisabledTurnsTheFirstButtonOtherThanHelpBackOn()
+        public void AllDisabledTurnsTheFirstButtonOtherThanHelpBackOn()
         {
             IntPtr dlg = Dialog.Create(9, 2, 4);
             DlgButtons buttons = Located(dlg);
@@ -176,7 +176,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X4_OnlyAnAuxiliaryButtonsClickIsTold()
+        public void OnlyAnAuxiliaryButtonsClickIsTold()
         {
             IntPtr dlg = Dialog.Create(1, 2);
             DlgButtons buttons = Located(dlg);

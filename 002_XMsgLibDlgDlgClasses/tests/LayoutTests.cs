@@ -5,7 +5,7 @@ using static XMsgLib.Dlg.DlgClasses.NativeMethods;
 
 namespace XMsgLib.Tests
 {
-    /// <summary>X1 layout and X2 fonts.</summary>
+    /// <summary>Layout and fonts.</summary>
     public class LayoutTests
     {
         private const string Short = "Saved.";
@@ -34,7 +34,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X1_LayoutFollowsTheMessageAndStacksTheParts()
+        public void LayoutFollowsTheMessageAndStacksTheParts()
         {
             DlgDimensions small = Layout(Short, 0, 0), big = Layout(Long, 0, 0);
             Assert.True(big.DlgClientOptDimensions.cx > small.DlgClientOptDimensions.cx);
@@ -49,7 +49,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X1_LimitsFixOrCapTheSize()
+        public void LimitsFixOrCapTheSize()
         {
             Assert.Equal(300, Layout(Long, -300, 0).DlgClientOptDimensions.cx);
             DlgDimensions fixedSize = Layout(Short, -500, -260);
@@ -60,7 +60,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X1_TextInputShrinksWhenTheContentDoesNotFit()
+        public void TextInputShrinksWhenTheContentDoesNotFit()
         {
             DlgDimensions roomy = Layout(Short, 0, 0, 100), tight = Layout(Short, 0, 150, 100);
             int overflow = roomy.DlgClientMinDimensions.cy - 150;
@@ -72,7 +72,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X1_AShortMessageIsCentredBesideTheIcon()
+        public void AShortMessageIsCentredBesideTheIcon()
         {
             DlgDimensions small = Layout(Short, 0, 0), big = Layout(Long, 0, 0);
             Assert.True(small.MsgOptDimensions.cy < 48);
@@ -92,7 +92,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X2_AssignCtrlFontBuildsTheFontAndSetWindowFontAppliesIt()
+        public void AssignCtrlFontBuildsTheFontAndSetWindowFontAppliesIt()
         {
             IntPtr dlg = Dialog.Create();
             var ctrl = new MsgboxChildWindow();
@@ -108,7 +108,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X2_UnsetFieldsKeepTheSystemMessageFontAndOnlyOneHandleIsOwned()
+        public void UnsetFieldsKeepTheSystemMessageFontAndOnlyOneHandleIsOwned()
         {
             var font = new CtrlFont();
             IntPtr first = font.CreateCtrlFont();

@@ -6,11 +6,11 @@ using static XMsgLib.Dlg.DlgClasses.NativeMethods;
 
 namespace XMsgLib.Tests
 {
-    /// <summary>X5 icons and X6 backgrounds.</summary>
+    /// <summary>Icons and backgrounds.</summary>
     public class ResourceTests
     {
         [Fact]
-        public void X5_IconsAreLoadedIntoTheStylesSlotAndSetOnAStaticWindow()
+        public void IconsAreLoadedIntoTheStylesSlotAndSetOnAStaticWindow()
         {
             string ico = Dialog.TempFile(".ico");
             var icons = new DlgIcons(FixedValues.ICON_COUNT);
@@ -32,7 +32,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X5_TheStylesIconBitsPickTheSlotAndAStyleWithoutThemIsIgnored()
+        public void TheStylesIconBitsPickTheSlotAndAStyleWithoutThemIsIgnored()
         {
             string ico = Dialog.TempFile(".ico");
             var icons = new DlgIcons(FixedValues.ICON_COUNT);
@@ -57,7 +57,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X5_AnOwnIconIsDestroyedOnResetABorrowedOneIsNot()
+        public void AnOwnIconIsDestroyedOnResetABorrowedOneIsNot()
         {
             string ico = Dialog.TempFile(".ico");
             var owned = new DlgIcon();
@@ -74,7 +74,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X6_EveryKindOfBrushLoadsAndIsUsableOnceSwitchedOn()
+        public void EveryKindOfBrushLoadsAndIsUsableOnceSwitchedOn()
         {
             string bmp = Dialog.TempFile(".bmp"), dll = Dialog.TempFile(".dll");
             var colors = new DlgColors(FixedValues.DLGCOLOR_COUNT);
@@ -111,7 +111,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X6_OwnBrushesAreReleasedCallerAndSystemOnesKept()
+        public void OwnBrushesAreReleasedCallerAndSystemOnesKept()
         {
             var colors = new DlgColors(FixedValues.DLGCOLOR_COUNT);
             IntPtr solid = colors.LoadBackcolorFromSolidColor(0, 0x123456);
@@ -129,7 +129,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X6_AnOutOfRangeColourIndexGivesAZeroHandle()
+        public void AnOutOfRangeColourIndexGivesAZeroHandle()
         {
             var colors = new DlgColors(FixedValues.DLGCOLOR_COUNT);
             Assert.Equal(IntPtr.Zero, colors.LoadBackcolorFromSolidColor(FixedValues.DLGCOLOR_COUNT, 0xFF));

@@ -5,11 +5,11 @@ using static XMsgLib.Dlg.DlgClasses.NativeMethods;
 
 namespace XMsgLib.Tests
 {
-    /// <summary>X7 windows and X8 static windows.</summary>
+    /// <summary>Windows and static windows.</summary>
     public class WindowTests
     {
         [Fact]
-        public void X7_MsgboxBaseWindowReadsAndPlacesAWindow()
+        public void MsgboxBaseWindowReadsAndPlacesAWindow()
         {
             IntPtr dlg = Dialog.Create();
             var window = new MsgboxBaseWindow();
@@ -41,7 +41,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X7_DlgPositionAndDlgReturnResetTheirRecords()
+        public void DlgPositionAndDlgReturnResetTheirRecords()
         {
             var position = new DlgPosition();
             position.isuserdefined = 1;
@@ -60,7 +60,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X8_StaticWindowsAreCreatedWithTheirIdAndDestroyed()
+        public void StaticWindowsAreCreatedWithTheirIdAndDestroyed()
         {
             IntPtr dlg = Dialog.Create();
             var statics = new DlgStaticWindows(FixedValues.STW_COUNT);
@@ -80,7 +80,7 @@ namespace XMsgLib.Tests
         }
 
         [Fact]
-        public void X8_AnAdoptedWindowIsLeftAlone()
+        public void AnAdoptedWindowIsLeftAlone()
         {
             IntPtr dlg = Dialog.Create();
             IntPtr adopted = Dialog.Child(dlg, "STATIC", "Mine", 0x11, 0, 0, 10, 10);
